@@ -4,7 +4,6 @@ namespace WinFormsCS
 	using System.Drawing;
 	using System.ComponentModel;
 	using System.Windows.Forms;
-	using UltimateSpellDialog;
 
 	public class Form1 : System.Windows.Forms.Form
 	{
