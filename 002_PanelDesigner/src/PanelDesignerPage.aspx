@@ -1,6 +1,6 @@
 <%@ Page AutoEventWireup="false" ValidateRequest="false" Inherits="PanelDesigner.PanelDesignerPage" %>
 <%@ Register TagPrefix="ie" Namespace="Microsoft.Web.UI.WebControls" Assembly="Microsoft.Web.UI.WebControls" %>
-<%@ Register TagPrefix="demo" Namespace="Bellevia.WebControls" Assembly="UltimatePanel" %>
+<%@ Register TagPrefix="demo" Namespace="Bellevia.WebControls" Assembly="LiveDemo" %>
 <html>
 <head><title>Panel Designer</title></head>
 <body>
