@@ -2,7 +2,7 @@
 <%@ Register TagPrefix="ie" Namespace="Microsoft.Web.UI.WebControls" Assembly="Microsoft.Web.UI.WebControls" %>
 <%@ Register TagPrefix="demo" Namespace="Bellevia.WebControls" Assembly="LiveDemo" %>
 <html>
-<head><title>Panel Designer</title></head>
+<head><meta charset="utf-8" /><title>Panel Designer</title></head>
 <body>
 <form runat="server">
   <div><asp:Image id="imgBellevia" runat="server" ImageUrl="Images/Logo.gif" AlternateText="Logo" />
