@@ -1414,8 +1414,8 @@ Public Class MenuDesignerPage
             SaveValues.Add(attr.Value)
         Next
 
-        MenuIdFldName = "[ID]," + Left(MenuIdFldName, Len(MenuIdFldName) - 1)
-        SaveDataSource = "?," + Left(SaveDataSource, Len(SaveDataSource) - 1)
+        MenuIdFldName = ("[ID]," + MenuIdFldName).TrimEnd(","c)
+        SaveDataSource = ("?," + SaveDataSource).TrimEnd(","c)
         SaveValues.Insert(0, menuIdStr)
 
         Dim dbCon As New System.Data.OleDb.OleDbConnection(connString)

@@ -224,4 +224,14 @@ Public Class PanelDesignerPageTests
         page.Click("ibRefreshPanel")
         Assert.Contains("<style type=""text/css"">.demo { color: blue }</style>", page.Html)
     End Sub
+
+    <Fact>
+    Public Sub MalformedXmlIsReportedAndTheDemoIsEmpty()
+        Dim page As New WebPage(host.Url)
+        page.Click("ibAddItem")
+        page.Fields("txtXml") = "<Panel><Group><Item ID=""Item1"""
+        page.Click("ibRefreshPanel")
+        Assert.Contains("Panel tree cannot be loaded.", page.Status)
+        Assert.Matches("<div id=""up""><style type=""text/css"">[^<]*</style></div>", page.Html)
+    End Sub
 End Class

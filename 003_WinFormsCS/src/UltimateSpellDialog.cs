@@ -531,6 +531,7 @@ namespace WinFormsCS
 			btnAddToDictionary.Enabled = false;
 			btnChange.Enabled = false;
 			btnChangeAll.Enabled = false;
+			txtSpellError.Enabled = false;
 		}
 
 		private void ProcessWord(string word)
@@ -725,10 +726,10 @@ namespace WinFormsCS
 		{
 			LoadLanguage(@"..\..\UltimateSpellInclude\Language\English.xml");
 
+			Initialize();
 			// if we have text to spell check...
 			if (textToSpellCheck.Length != 0)
 			{
-				Initialize();
 				ResumeSpellCheck();
 			}
 			else

@@ -1,7 +1,10 @@
 using System;
 using System.IO;
+using System.Drawing;
 using System.Linq;
 using System.Runtime.CompilerServices;
+using System.Runtime.InteropServices;
+using System.Threading;
 using System.Windows.Forms;
 using WinFormsCS;
 using Xunit;
@@ -60,6 +63,28 @@ namespace WinFormsCS.Tests
 		private static void Click(Form dialog, string name)
 		{
 			Find<Button>(dialog, name).PerformClick();
+		}
+
+		[DllImport("libX11.so.6")] private static extern IntPtr XOpenDisplay(IntPtr name);
+		[DllImport("libX11.so.6")] private static extern int XCloseDisplay(IntPtr display);
+		[DllImport("libXtst.so.6")] private static extern int XTestFakeMotionEvent(IntPtr display, int screen, int x, int y, UIntPtr delay);
+		[DllImport("libXtst.so.6")] private static extern int XTestFakeButtonEvent(IntPtr display, uint button, int isPress, UIntPtr delay);
+
+		// A left click on the control's middle, sent through the X server as a user's click is,
+		// so the windowing system decides which window gets it.
+		private static void UserClick(Control control)
+		{
+			Point point = control.PointToScreen(new Point(control.Width / 2, control.Height / 2));
+			IntPtr display = XOpenDisplay(IntPtr.Zero);
+			XTestFakeMotionEvent(display, -1, point.X, point.Y, UIntPtr.Zero);
+			XTestFakeButtonEvent(display, 1, 1, UIntPtr.Zero);
+			XTestFakeButtonEvent(display, 1, 0, UIntPtr.Zero);
+			XCloseDisplay(display);
+			for (int i = 0; i < 25; i++)
+			{
+				Application.DoEvents();
+				Thread.Sleep(20);
+			}
 		}
 
 		private static string ErrorType(Form dialog) { return Find<Label>(dialog, "lblSpellErrorType").Text; }
@@ -226,6 +251,30 @@ namespace WinFormsCS.Tests
 			{
 				Assert.Equal("The spelling check is complete.", ErrorType(d));
 				Assert.False(Find<Button>(d, "btnIgnore").Enabled);
+				Click(d, "btnOK");
+			});
+		}
+
+		[Fact]
+		public void ClickInTextAfterCompleteKeepsTheDialog()
+		{
+			Run("Our gardn has a wooden gaet.", d =>
+			{
+				Click(d, "btnIgnore");
+				Click(d, "btnIgnore");
+				UserClick(Find<TextBox>(d, "txtSpellError"));
+				Assert.True(d.Visible);
+				Assert.Equal("The spelling check is complete.", ErrorType(d));
+				Click(d, "btnOK");
+			});
+		}
+
+		[Fact]
+		public void EmptyTextOptionsCanBeChanged()
+		{
+			Run("", d =>
+			{
+				Find<CheckBox>(d, "cbIgnoreWordsInUppercase").Checked = false;
 				Click(d, "btnOK");
 			});
 		}

@@ -14,8 +14,12 @@ Friend Module DemoXml
         If sourceXml <> "" Then
             Dim doc As New XmlDocument
             doc.XmlResolver = Nothing
-            doc.LoadXml(sourceXml)
-            If doc.DocumentElement.FirstChild IsNot Nothing Then RenderGroup(control, writer, doc.DocumentElement.FirstChild)
+            ' XML that can't be read renders an empty demo; the page reports it.
+            Try
+                doc.LoadXml(sourceXml)
+                If doc.DocumentElement.FirstChild IsNot Nothing Then RenderGroup(control, writer, doc.DocumentElement.FirstChild)
+            Catch ex As XmlException
+            End Try
         End If
         writer.Write("</div>")
     End Sub
