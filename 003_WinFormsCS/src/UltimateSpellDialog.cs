@@ -534,7 +534,8 @@ namespace WinFormsCS
 			txtSpellError.Enabled = false;
 		}
 
-		private void ProcessWord(string word)
+		// Returns true when the word stops the check for the user, false when it passes.
+		private bool ProcessWord(string word)
 		{
 			ArrayList arrSpellError = speller.SpellCheck(word);
 			bool foundMispelledWord = (arrSpellError.Count > 0);
@@ -560,27 +561,28 @@ namespace WinFormsCS
 					PopulateSpellErrorType(spellError, foundRepeatedWord);
 					PopulateSpellErrorText(spellError, foundRepeatedWord);
 					PopulateSuggestions(spellError, foundRepeatedWord);
-					return;
+					return true;
 				}
 			}
-			// ProcessWord and ResumeSpellCheck call each other for every word that passes. The
-			// stack depth grows with the number of consecutive clean words.
-			ResumeSpellCheck();
+			return false;
 		}
 
 		public void ResumeSpellCheck()
 		{
-			// wordIdx starts at -1, so the first call lands on word 0.
-			wordIdx++;
-
-			// if we exhausted the word collection, it means we're done spell checking...
-			if (wordIdx >= wordColl.Count)
+			// Steps over the words that pass until one stops the check or the words run out.
+			do
 			{
-				HandleSpellCheckComplete();
-				return;
-			}
+				// wordIdx starts at -1, so the first call lands on word 0.
+				wordIdx++;
 
-			ProcessWord(GetCurrentWord());
+				// if we exhausted the word collection, it means we're done spell checking...
+				if (wordIdx >= wordColl.Count)
+				{
+					HandleSpellCheckComplete();
+					return;
+				}
+			}
+			while (!ProcessWord(GetCurrentWord()));
 		}
 
 		private void InsertIntoArray(ArrayList al, string str)
@@ -642,12 +644,15 @@ namespace WinFormsCS
 			// delete a repeated word...
 			if (btnChange.Text == strDelete)
 			{
-				// Delete mode is detected from the button caption. The preceding space is taken in
-				// too, so "the the cat" with the second "the" at index 4 loses " the" at 3..6 and
-				// becomes "the cat".
-				oldWord = " " + oldWord;
-				index--;
-				length++;
+				// Delete mode is detected from the button caption. The white space before the word
+				// is taken in too, so "the the cat" with the second "the" at index 4 loses " the"
+				// at 3..6 and becomes "the cat".
+				while (index > 0 && char.IsWhiteSpace(textToSpellCheck[index - 1]))
+				{
+					index--;
+					length++;
+				}
+				oldWord = textToSpellCheck.ToString(index, length);
 			}
 
 			textToSpellCheck.Replace(oldWord, newWord, index, length);
@@ -665,8 +670,8 @@ namespace WinFormsCS
 		private string ReplaceAllWholeWords(string str, string oldValue, string newValue)
 		{
 			// oldValue comes from a \w+ match, so it holds only word characters and needs no regex
-			// escaping.
-			return Regex.Replace(str, @"\b" + oldValue + @"\b", newValue);
+			// escaping. A $ in newValue is doubled so that it is taken as text.
+			return Regex.Replace(str, @"\b" + oldValue + @"\b", newValue.Replace("$", "$$"));
 		}
 
 		private void btnChangeAll_Click(object sender, System.EventArgs e)
@@ -741,6 +746,15 @@ namespace WinFormsCS
 		private void LoadDictionary(string dic)
 		{
 			speller = new Karamasoft.WebControls.UltimateSpell.Speller(dic);
+			// A new speller takes the options that the check boxes show.
+			speller.IgnoreWordsInUpperCase = cbIgnoreWordsInUppercase.Checked;
+			speller.IgnoreWordsInMixedCase = cbIgnoreWordsInMixedCase.Checked;
+			speller.IgnoreWordsWithNumbers = cbIgnoreWordsWithNumbers.Checked;
+			speller.IgnoreRepeatedWords = cbIgnoreRepeatedWords.Checked;
+			speller.IgnoreInternetAddresses = cbIgnoreInternetAddresses.Checked;
+			speller.IgnoreEmailAddresses = cbIgnoreEmailAddresses.Checked;
+			speller.IgnoreFilenames = cbIgnoreFilenames.Checked;
+			speller.IgnoreHtmlTags = cbIgnoreHTMLTags.Checked;
 		}
 
 		private void LoadCustomDictionary(string customDic)

@@ -168,6 +168,12 @@ namespace WinFormsCS.Tests
 				Click(d, "btnOK");
 			});
 			Assert.Equal("the cat", result);
+			result = Run("the\r\nthe cat", d =>
+			{
+				Click(d, "btnChange");
+				Click(d, "btnOK");
+			});
+			Assert.Equal("the cat", result);
 		}
 
 		[Fact]
@@ -177,11 +183,14 @@ namespace WinFormsCS.Tests
 			string before = File.ReadAllText(file);
 			try
 			{
-				Run("zorbleflux qwzx", d =>
+				Run("zorbleflux qwzx HELLOO", d =>
 				{
 					Assert.Equal("zorbleflux", Highlighted(d));
+					Find<CheckBox>(d, "cbIgnoreWordsInUppercase").Checked = false;
 					Click(d, "btnAddToDictionary");
 					Assert.Equal("qwzx", Highlighted(d));
+					Click(d, "btnIgnore");
+					Assert.Equal("HELLOO", Highlighted(d));
 					Click(d, "btnCancel");
 				});
 				Assert.Contains("zorbleflux", File.ReadAllLines(file));
@@ -229,6 +238,16 @@ namespace WinFormsCS.Tests
 				Find<CheckBox>(d, "cbIgnoreWordsInMixedCase").Checked = true;
 				Assert.Equal("Mixed case:", ErrorType(d));
 				Click(d, "btnCancel");
+			});
+		}
+
+		[Fact]
+		public void LongCorrectTextCompletes()
+		{
+			Run(string.Join("\r\n", Enumerable.Repeat("the cat sat on a mat", 3000)), d =>
+			{
+				Assert.Equal("The spelling check is complete.", ErrorType(d));
+				Click(d, "btnOK");
 			});
 		}
 
