@@ -84,7 +84,7 @@ Public Class MenuDesignerPage
                     If Request.Item("dbMenuID") IsNot Nothing Then
                         txtMenuID.Text = Request.Item("dbMenuID")
                     End If
-                    If (BrowseText.Value <> "") AndAlso (IO.File.Exists(BrowseText.Value) = True) Then
+                    If (BrowseText.Value <> "") AndAlso (IO.File.Exists(BrowseText.Value) = True) AndAlso InMenuFolder(BrowseText.Value) Then
                         'Load the menu from the file
                         LoadMenuFromFile()
                     ElseIf (txtConnStr.Text <> "") And (txtMenuID.Text <> "") Then
@@ -472,6 +472,7 @@ Public Class MenuDesignerPage
                 pos2 = cssFile.LastIndexOf("/")
                 cssFile = Request.Item("menuFile").Substring( _
                     0, pos1 + 1) + cssFile.Substring(pos2 + 1)
+                If Not InMenuFolder(cssFile) Then cssFile = ""
             Else
                 cssFile = MapPath(cssFile)
             End If
@@ -1211,7 +1212,7 @@ Public Class MenuDesignerPage
         If menuFile = "" Then
             lblStatus.Text = "Enter filename (e.g. C:\Menu.xml) in the 'Menu Source XML File' textbox."
         Else
-            If IO.File.Exists(menuFile) Then
+            If IO.File.Exists(menuFile) AndAlso InMenuFolder(menuFile) Then
                 Try
                     menu.Load(menuFile)
 
@@ -1246,6 +1247,7 @@ Public Class MenuDesignerPage
             lblStatus.Text = "Enter filename (e.g. C:\Menu.xml) in the 'Menu Source XML File' textbox."
         Else
             Try
+                If Not InMenuFolder(menuFile) Then Throw New UnauthorizedAccessException
                 ChangeCssFile(menuFile)
                 menu.Save(menuFile)
                 SaveCssFile()
@@ -1532,7 +1534,8 @@ Public Class MenuDesignerPage
             lblStatus.Text = "Enter MenuCssFile."
         Else
             Try
-                If IO.File.Exists(MapPath(originalCssFile)) Then
+                'Only a CSS file of the application is written in place
+                If IO.File.Exists(MapPath(originalCssFile)) AndAlso LCase(IO.Path.GetExtension(originalCssFile)) = ".css" Then
                     Dim cssFile As New StreamWriter(MapPath(originalCssFile))
                     cssFile.Write(txtMenuCss.Text)
                     cssFile.Close()
@@ -1540,7 +1543,7 @@ Public Class MenuDesignerPage
                     Dim menuFile As String = BrowseText.Value
                     Dim pos As Integer = menuFile.LastIndexOf("\")
                     Dim posCss As Integer
-                    If (pos > -1) Then
+                    If (pos > -1) AndAlso InMenuFolder(menuFile) Then
                         posCss = originalCssFile.LastIndexOf("\")
                         If (posCss = -1) Then
                             posCss = originalCssFile.LastIndexOf("/")
@@ -1559,6 +1562,12 @@ Public Class MenuDesignerPage
             End Try
         End If
     End Sub
+
+    Private Function InMenuFolder(ByVal file As String) As Boolean
+        'Menu files and the CSS files beside them are read and written only inside the folder of the MenuFolder setting
+        Dim folder As String = IO.Path.GetFullPath(MapPath(System.Web.Configuration.WebConfigurationManager.AppSettings("MenuFolder"))).TrimEnd(IO.Path.DirectorySeparatorChar) + IO.Path.DirectorySeparatorChar
+        Return IO.Path.GetFullPath(file.Replace("\"c, IO.Path.DirectorySeparatorChar)).StartsWith(folder, StringComparison.OrdinalIgnoreCase)
+    End Function
 
     Private Function GetHighestItemID() As String
         Dim menuXml As New XmlDocument

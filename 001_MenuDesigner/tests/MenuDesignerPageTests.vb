@@ -14,14 +14,18 @@ Public Class MenuDesignerPageTests
 
     Private ReadOnly host As MenuHost
     Private ReadOnly folder As String = Path.GetFullPath(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()))
+    ' Inside the folder of the MenuFolder setting.
+    Private ReadOnly menuFolder As String = Path.Combine(PageHost.RepositoryFolder(), "001_MenuDesigner", "src", "App_Data", Path.GetRandomFileName())
 
     Public Sub New(ByVal host As MenuHost)
         Me.host = host
         Directory.CreateDirectory(folder)
+        Directory.CreateDirectory(menuFolder)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(folder, True)
+        Directory.Delete(menuFolder, True)
     End Sub
 
     ' Menu > Item1 (> Item3), Item2; Item2 stays selected.
@@ -196,14 +200,14 @@ Public Class MenuDesignerPageTests
 
     <Fact>
     Public Sub SaveOpenAndNewMenu()
-        Dim file As String = folder.Replace("/", "\") & "\Menu.xml"
+        Dim file As String = menuFolder.Replace("/", "\") & "\Menu.xml"
         Dim page As WebPage = TwoItems()
         page.Click("ibSaveMenu")
         Assert.Equal("Enter filename (e.g. C:\Menu.xml) in the 'Menu Source XML File' textbox.", page.Status)
         page.Fields("BrowseText") = file
         page.Click("ibSaveMenu")
         Assert.Equal("", page.Status)
-        Assert.Contains("Item3", IO.File.ReadAllText(Path.Combine(folder, "Menu.xml")))
+        Assert.Contains("Item3", IO.File.ReadAllText(Path.Combine(menuFolder, "Menu.xml")))
         page.Click("ibNewMenu")
         Assert.Equal("<?xml version=""1.0"" encoding=""utf-8""?><Menu></Menu>", page.Xml)
         page.Click("ibOpenMenu")
@@ -216,6 +220,37 @@ Public Class MenuDesignerPageTests
         opened.Fields("BrowseText") = file & ".missing"
         opened.Click("ibOpenMenu")
         Assert.Equal("Menu XML file not found.", opened.Status)
+    End Sub
+
+    <Fact>
+    Public Sub FilesOutsideTheMenuFolderAreNeitherReadNorWritten()
+        Dim outside As String = folder.Replace("/", "\") & "\Menu.xml"
+        File.WriteAllText(Path.Combine(folder, "Menu.xml"), "<Menu><Group><Item ID=""Item7"" Caption=""Outside"" /></Group></Menu>")
+        File.WriteAllText(Path.Combine(folder, "Outside.css"), ".outside { color: red }")
+        Dim page As New WebPage(host.Url & "?menuFile=" & Uri.EscapeDataString(outside))
+        Assert.Equal("<?xml version=""1.0"" encoding=""utf-8""?><Menu></Menu>", page.Xml)
+        page.Click("ibOpenMenu")
+        Assert.Equal("Menu XML file not found.", page.Status)
+        page.Change("txtMenu_CssFile", "Outside.css")
+        Assert.Equal("", page.Fields("txtMenuCss"))
+        page.Fields("BrowseText") = outside & ".new"
+        page.Click("ibSaveMenu")
+        Assert.Contains("Menu XML file cannot be saved.", page.Status)
+        Assert.False(File.Exists(Path.Combine(folder, "Menu.xml.new")))
+
+        ' A page of the application named as the CSS file is not overwritten.
+        Dim aspx As String = Path.Combine(PageHost.RepositoryFolder(), "001_MenuDesigner", "src", "TestMenu.aspx")
+        File.WriteAllText(aspx, "page")
+        Try
+            Dim saved As New WebPage(host.Url)
+            saved.Change("txtMenu_CssFile", "~/TestMenu.aspx")
+            saved.Fields("txtMenuCss") = ".menu { color: red }"
+            saved.Fields("BrowseText") = menuFolder.Replace("/", "\") & "\Menu.xml"
+            saved.Click("ibSaveMenu")
+            Assert.Equal("page", File.ReadAllText(aspx))
+        Finally
+            File.Delete(aspx)
+        End Try
     End Sub
 
     <Fact>

@@ -438,9 +438,9 @@ Public Class PanelDesignerCore
         Dim parentOfParentNode As Xml.XmlNode = itemNode.ParentNode.ParentNode
         grandParentNode.InsertAfter(itemNode, parentOfParentNode)
 
-        ' The moved item gets a new empty Group appended, so it can take children and can later
-        ' move right again.
-        itemNode = AddNewGroup(itemNode)
+        ' The moved item gets a new empty Group appended if it has none, so it can take children
+        ' and can later move right again.
+        If Not itemNode.HasChildNodes Then itemNode = AddNewGroup(itemNode)
 
         Return True
     End Function

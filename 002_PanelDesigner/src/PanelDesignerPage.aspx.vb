@@ -114,7 +114,7 @@ Public Class PanelDesignerPage
                         txtPanelID.Text = Request("dbPanelID")
                     End If
 
-                    If BrowseText.Value <> "" AndAlso File.Exists(BrowseText.Value) Then
+                    If BrowseText.Value <> "" AndAlso File.Exists(BrowseText.Value) AndAlso InPanelFolder(BrowseText.Value) Then
                         LoadPanelFromFile()
                     ElseIf txtConnStr.Text <> "" And txtPanelID.Text <> "" Then
                         LoadPanelFromDatabase()
@@ -610,6 +610,7 @@ Public Class PanelDesignerPage
                 Dim IndexStartOfFilename As Integer = Request("panelFile").LastIndexOf("\")
                 Dim IndexStartOfCssFile As Integer = cssFile.LastIndexOf("/")
                 cssFile = Request("panelFile").Substring(0, IndexStartOfFilename + 1) & cssFile.Substring(IndexStartOfCssFile + 1)
+                If Not InPanelFolder(cssFile) Then cssFile = ""
             Else
                 cssFile = MapPath(cssFile)
             End If
@@ -1641,7 +1642,7 @@ Public Class PanelDesignerPage
 
         If sourceFile = "" Then
             lblStatus.Text = "Enter filename (e.g. C:\Panel.xml) in the 'Panel Source XML File' textbox."
-        ElseIf File.Exists(sourceFile) Then
+        ElseIf File.Exists(sourceFile) AndAlso InPanelFolder(sourceFile) Then
             Try
                 panel.Load(sourceFile)
 
@@ -1678,6 +1679,7 @@ Public Class PanelDesignerPage
             lblStatus.Text = "Enter filename (e.g. C:\Panel.xml) in the 'Panel Source XML File' textbox."
         Else
             Try
+                If Not InPanelFolder(sourceFile) Then Throw New UnauthorizedAccessException
                 ChangeCssFile(sourceFile)
                 panel.Save(sourceFile)
                 SaveCssFile()
@@ -1950,7 +1952,8 @@ Public Class PanelDesignerPage
             lblStatus.Text = "PanelCssFile cannot be blank."
         Else
             Try
-                If File.Exists(MapPath(cssFile)) Then
+                ' Only a CSS file of the application is written in place
+                If File.Exists(MapPath(cssFile)) AndAlso LCase(Path.GetExtension(cssFile)) = ".css" Then
                     Dim writer As StreamWriter
                     writer = New StreamWriter(MapPath(cssFile))
                     writer.Write(txtPanelCss.Text)
@@ -1962,7 +1965,7 @@ Public Class PanelDesignerPage
                     directoryIndex = panelFileDir.LastIndexOf("\")
 
 
-                    If directoryIndex > -1 Then
+                    If directoryIndex > -1 AndAlso InPanelFolder(panelFileDir) Then
                         Dim cssFileIndex As Integer
                         cssFileIndex = cssFile.LastIndexOf("\")
 
@@ -1985,6 +1988,12 @@ Public Class PanelDesignerPage
             End Try
         End If
     End Sub
+
+    Private Function InPanelFolder(ByVal file As String) As Boolean
+        ' Panel files and the CSS files beside them are read and written only inside the folder of the PanelFolder setting
+        Dim folder As String = Path.GetFullPath(MapPath(WebConfigurationManager.AppSettings("PanelFolder"))).TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar
+        Return Path.GetFullPath(file.Replace("\"c, Path.DirectorySeparatorChar)).StartsWith(folder, StringComparison.OrdinalIgnoreCase)
+    End Function
 #End Region
 
 #Region " Find Next Group ID/Item ID "

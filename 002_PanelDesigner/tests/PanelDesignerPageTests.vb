@@ -14,14 +14,18 @@ Public Class PanelDesignerPageTests
 
     Private ReadOnly host As PanelHost
     Private ReadOnly folder As String = Path.GetFullPath(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()))
+    ' Inside the folder of the PanelFolder setting.
+    Private ReadOnly panelFolder As String = Path.Combine(PageHost.RepositoryFolder(), "002_PanelDesigner", "src", "App_Data", Path.GetRandomFileName())
 
     Public Sub New(ByVal host As PanelHost)
         Me.host = host
         Directory.CreateDirectory(folder)
+        Directory.CreateDirectory(panelFolder)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(folder, True)
+        Directory.Delete(panelFolder, True)
     End Sub
 
     ' A panel with two group headers, Item1 (with Item3 under it) and Item2; Item2 stays selected.
@@ -105,6 +109,11 @@ Public Class PanelDesignerPageTests
         Assert.Contains("</Item><Item ID=""Item2"" Caption=""New Item""><Group /></Item></Group>", page.Xml)
         page.Click("ibMoveLeft")
         Assert.Equal("Item can't move left.", page.Status)
+        page.SelectNode("0.0.0")
+        page.Click("ibAddItem")
+        page.SelectNode("0.0.0")
+        page.Click("ibMoveLeft")
+        Assert.Contains("<Item ID=""Item3"" Caption=""New Item""><Group><Item ID=""Item4"" Caption=""New Item"" /></Group></Item>", page.Xml)
         page.SelectNode("0")
         For Each move As String In {"Up", "Down", "Left", "Right"}
             page.Click("ibMove" & move)
@@ -178,15 +187,15 @@ Public Class PanelDesignerPageTests
 
     <Fact>
     Public Sub SaveOpenAndNewPanel()
-        Dim file As String = folder.Replace("/", "\") & "\Panel.xml"
+        Dim file As String = panelFolder.Replace("/", "\") & "\Panel.xml"
         Dim page As WebPage = TwoGroups()
         page.Click("ibSavePanel")
         Assert.Equal("Enter filename (e.g. C:\Panel.xml) in the 'Panel Source XML File' textbox.", page.Status)
         page.Fields("BrowseText") = file
         page.Click("ibSavePanel")
         Assert.Equal("", page.Status)
-        Assert.Contains("Item3", IO.File.ReadAllText(Path.Combine(folder, "Panel.xml")))
-        Assert.True(IO.File.Exists(Path.Combine(folder, "UltimatePanel.css")))
+        Assert.Contains("Item3", IO.File.ReadAllText(Path.Combine(panelFolder, "Panel.xml")))
+        Assert.True(IO.File.Exists(Path.Combine(panelFolder, "UltimatePanel.css")))
         page.Click("ibNewPanel")
         Assert.DoesNotContain("Item1", page.Xml)
         page.Click("ibOpenPanel")
@@ -199,6 +208,37 @@ Public Class PanelDesignerPageTests
         opened.Fields("BrowseText") = file & ".missing"
         opened.Click("ibOpenPanel")
         Assert.Equal("Panel XML file not found.", opened.Status)
+    End Sub
+
+    <Fact>
+    Public Sub FilesOutsideThePanelFolderAreNeitherReadNorWritten()
+        Dim outside As String = folder.Replace("/", "\") & "\Panel.xml"
+        File.WriteAllText(Path.Combine(folder, "Panel.xml"), "<Panel><Group><Item ID=""Item7"" Caption=""Outside"" /></Group></Panel>")
+        File.WriteAllText(Path.Combine(folder, "Outside.css"), ".outside { color: red }")
+        Dim page As New WebPage(host.Url & "?panelFile=" & Uri.EscapeDataString(outside))
+        Assert.DoesNotContain("Item7", page.Xml)
+        page.Click("ibOpenPanel")
+        Assert.Equal("Panel XML file not found.", page.Status)
+        page.Change("txtPanel_CssFile", "Outside.css")
+        Assert.Equal("", page.Fields("txtPanelCss"))
+        page.Fields("BrowseText") = outside & ".new"
+        page.Click("ibSavePanel")
+        Assert.Contains("Panel XML file cannot be saved.", page.Status)
+        Assert.False(File.Exists(Path.Combine(folder, "Panel.xml.new")))
+
+        ' A page of the application named as the CSS file is not overwritten.
+        Dim aspx As String = Path.Combine(PageHost.RepositoryFolder(), "002_PanelDesigner", "src", "TestPanel.aspx")
+        File.WriteAllText(aspx, "page")
+        Try
+            Dim saved As New WebPage(host.Url)
+            saved.Change("txtPanel_CssFile", "~/TestPanel.aspx")
+            saved.Fields("txtPanelCss") = ".panel { color: red }"
+            saved.Fields("BrowseText") = panelFolder.Replace("/", "\") & "\Panel.xml"
+            saved.Click("ibSavePanel")
+            Assert.Equal("page", File.ReadAllText(aspx))
+        Finally
+            File.Delete(aspx)
+        End Try
     End Sub
 
     <Fact>
