@@ -1349,13 +1349,22 @@ Public Class MenuDesignerPage
                     menuDoc.LoadXml(menu.GetMenu)
                     menuRootNode = menuDoc.DocumentElement()
                     If Not (menuRootNode Is Nothing) Then
-                        DeleteMenuFromDB(menuIdStr, dbConn)
-                        SaveMenuToDB(menuRootNode, menuIdStr, dbConn)
-                        Dim groupRootNode As XmlNode
-                        groupRootNode = menuRootNode.FirstChild
-                        If Not (groupRootNode Is Nothing) Then
-                            SaveItemsToDB(groupRootNode, menuIdStr, "MenuRoot", dbConn)
-                        End If
+                        ' The old rows are replaced in one transaction, so a failed insert keeps them.
+                        Dim dbCon As New System.Data.OleDb.OleDbConnection(dbConn)
+                        dbCon.Open()
+                        Try
+                            Dim dbTransaction As System.Data.OleDb.OleDbTransaction = dbCon.BeginTransaction()
+                            DeleteMenuFromDB(menuIdStr, dbTransaction)
+                            SaveMenuToDB(menuRootNode, menuIdStr, dbTransaction)
+                            Dim groupRootNode As XmlNode
+                            groupRootNode = menuRootNode.FirstChild
+                            If Not (groupRootNode Is Nothing) Then
+                                SaveItemsToDB(groupRootNode, menuIdStr, "MenuRoot", dbTransaction)
+                            End If
+                            dbTransaction.Commit()
+                        Finally
+                            dbCon.Close()
+                        End Try
                     End If
                     SaveCssFile()
                     lblMenuModified.Visible = False
@@ -1370,41 +1379,39 @@ Public Class MenuDesignerPage
         End If
     End Sub
 
-    Private Sub SaveItemsToDB(ByRef groupNode As XmlNode, ByVal menuIdStr As String, ByVal parentItemIdStr As String, ByVal connString As String)
+    Private Sub SaveItemsToDB(ByRef groupNode As XmlNode, ByVal menuIdStr As String, ByVal parentItemIdStr As String, ByVal dbTransaction As System.Data.OleDb.OleDbTransaction)
         Dim LocalGroupId As String
         Dim ItemNode As XmlNode
         Dim SortOrderIndx As Integer = 1
 
         For Each ItemNode In groupNode.ChildNodes
             If ItemNode.HasChildNodes Then
-                LocalGroupId = SaveGroupToDB(ItemNode.FirstChild, menuIdStr, connString)
-                SaveItemToDB(ItemNode, LocalGroupId, menuIdStr, parentItemIdStr, CStr(SortOrderIndx), connString)
-                SaveItemsToDB(ItemNode.FirstChild, menuIdStr, ItemNode.Attributes("ID").Value, connString)
+                LocalGroupId = SaveGroupToDB(ItemNode.FirstChild, menuIdStr, dbTransaction)
+                SaveItemToDB(ItemNode, LocalGroupId, menuIdStr, parentItemIdStr, CStr(SortOrderIndx), dbTransaction)
+                SaveItemsToDB(ItemNode.FirstChild, menuIdStr, ItemNode.Attributes("ID").Value, dbTransaction)
             Else
-                SaveItemToDB(ItemNode, "", menuIdStr, parentItemIdStr, CStr(SortOrderIndx), connString)
+                SaveItemToDB(ItemNode, "", menuIdStr, parentItemIdStr, CStr(SortOrderIndx), dbTransaction)
             End If
 
             SortOrderIndx += 1
         Next
     End Sub
 
-    Private Sub DeleteMenuFromDB(ByVal menuIdStr As String, ByVal connString As String)
-        Dim dbCon As New System.Data.OleDb.OleDbConnection(connString)
-        Dim dbCmdMenu As New System.Data.OleDb.OleDbCommand("DELETE FROM UltimateMenu WHERE (ID = ?)", dbCon)
+    Private Sub DeleteMenuFromDB(ByVal menuIdStr As String, ByVal dbTransaction As System.Data.OleDb.OleDbTransaction)
+        Dim dbCon As System.Data.OleDb.OleDbConnection = dbTransaction.Connection
+        Dim dbCmdMenu As New System.Data.OleDb.OleDbCommand("DELETE FROM UltimateMenu WHERE (ID = ?)", dbCon, dbTransaction)
         dbCmdMenu.Parameters.AddWithValue("?", menuIdStr)
-        Dim dbCmdGroupMenu As New System.Data.OleDb.OleDbCommand("DELETE FROM UltimateMenuGroup WHERE (MenuID = ?)", dbCon)
+        Dim dbCmdGroupMenu As New System.Data.OleDb.OleDbCommand("DELETE FROM UltimateMenuGroup WHERE (MenuID = ?)", dbCon, dbTransaction)
         dbCmdGroupMenu.Parameters.AddWithValue("?", menuIdStr)
-        Dim dbCmdItemMenu As New System.Data.OleDb.OleDbCommand("DELETE FROM UltimateMenuItem WHERE (MenuID = ?)", dbCon)
+        Dim dbCmdItemMenu As New System.Data.OleDb.OleDbCommand("DELETE FROM UltimateMenuItem WHERE (MenuID = ?)", dbCon, dbTransaction)
         dbCmdItemMenu.Parameters.AddWithValue("?", menuIdStr)
 
-        dbCon.Open()
         dbCmdMenu.ExecuteNonQuery()
         dbCmdGroupMenu.ExecuteNonQuery()
         dbCmdItemMenu.ExecuteNonQuery()
-        dbCon.Close()
     End Sub
 
-    Private Sub SaveMenuToDB(ByRef menuNode As XmlNode, ByVal menuIdStr As String, ByVal connString As String)
+    Private Sub SaveMenuToDB(ByRef menuNode As XmlNode, ByVal menuIdStr As String, ByVal dbTransaction As System.Data.OleDb.OleDbTransaction)
         Dim MenuIdFldName As String = ""
         Dim SaveDataSource As String = ""
         Dim SaveValues As New List(Of String)
@@ -1420,21 +1427,19 @@ Public Class MenuDesignerPage
         SaveDataSource = ("?," + SaveDataSource).TrimEnd(","c)
         SaveValues.Insert(0, menuIdStr)
 
-        Dim dbCon As New System.Data.OleDb.OleDbConnection(connString)
+        Dim dbCon As System.Data.OleDb.OleDbConnection = dbTransaction.Connection
 
         ' Insert new menu
-        Dim dbCmd As New System.Data.OleDb.OleDbCommand("INSERT INTO UltimateMenu (" + MenuIdFldName + ") values (" + SaveDataSource + ")", dbCon)
+        Dim dbCmd As New System.Data.OleDb.OleDbCommand("INSERT INTO UltimateMenu (" + MenuIdFldName + ") values (" + SaveDataSource + ")", dbCon, dbTransaction)
         For Each saveValue As String In SaveValues
             ' Convert <, >, & and " into XML correct format.
             dbCmd.Parameters.AddWithValue("?", ConvertXML(saveValue))
         Next
 
-        dbCon.Open()
         dbCmd.ExecuteNonQuery()
-        dbCon.Close()
     End Sub
 
-    Private Function SaveGroupToDB(ByRef groupNode As XmlNode, ByVal menuIdStr As String, ByVal connString As String) As String
+    Private Function SaveGroupToDB(ByRef groupNode As XmlNode, ByVal menuIdStr As String, ByVal dbTransaction As System.Data.OleDb.OleDbTransaction) As String
         ' Insert new groups
         Dim GroupIdFldName As String = ""
         Dim SaveDataSource As String = ""
@@ -1458,21 +1463,19 @@ Public Class MenuDesignerPage
             SaveDataSource = "?," + Left(SaveDataSource, Len(SaveDataSource) - 1)
             SaveValues.Insert(0, LocalGroupId)
 
-            Dim dbCon As New System.Data.OleDb.OleDbConnection(connString)
-            Dim dbCmd As New System.Data.OleDb.OleDbCommand("INSERT INTO UltimateMenuGroup (" + GroupIdFldName + ") values (" + SaveDataSource + ")", dbCon)
+            Dim dbCon As System.Data.OleDb.OleDbConnection = dbTransaction.Connection
+            Dim dbCmd As New System.Data.OleDb.OleDbCommand("INSERT INTO UltimateMenuGroup (" + GroupIdFldName + ") values (" + SaveDataSource + ")", dbCon, dbTransaction)
             For Each saveValue As String In SaveValues
                 ' Convert <, >, & and " into XML correct format.
                 dbCmd.Parameters.AddWithValue("?", ConvertXML(saveValue))
             Next
-            dbCon.Open()
             dbCmd.ExecuteNonQuery()
-            dbCon.Close()
         End If
 
         Return LocalGroupId
     End Function
 
-    Private Sub SaveItemToDB(ByRef itemNode As XmlNode, ByVal groupIdStr As String, ByVal menuIdStr As String, ByVal parentItemIdStr As String, ByVal sortOrderStr As String, ByVal connString As String)
+    Private Sub SaveItemToDB(ByRef itemNode As XmlNode, ByVal groupIdStr As String, ByVal menuIdStr As String, ByVal parentItemIdStr As String, ByVal sortOrderStr As String, ByVal dbTransaction As System.Data.OleDb.OleDbTransaction)
         ' Insert new item
         Dim ItemInfFldName As String = ""
         Dim SaveDataSource As String = ""
@@ -1500,16 +1503,14 @@ Public Class MenuDesignerPage
         SaveDataSource = "?," + Left(SaveDataSource, Len(SaveDataSource) - 1)
         SaveValues.Insert(0, parentItemIdStr)
 
-        Dim dbCon As New System.Data.OleDb.OleDbConnection(connString)
-        Dim dbCmd As New System.Data.OleDb.OleDbCommand("INSERT INTO UltimateMenuItem (" + ItemInfFldName + ") values (" + SaveDataSource + ")", dbCon)
+        Dim dbCon As System.Data.OleDb.OleDbConnection = dbTransaction.Connection
+        Dim dbCmd As New System.Data.OleDb.OleDbCommand("INSERT INTO UltimateMenuItem (" + ItemInfFldName + ") values (" + SaveDataSource + ")", dbCon, dbTransaction)
         For Each saveValue As String In SaveValues
             ' Convert <, >, & and " into XML correct format.
             dbCmd.Parameters.AddWithValue("?", ConvertXML(saveValue))
         Next
 
-        dbCon.Open()
         dbCmd.ExecuteNonQuery()
-        dbCon.Close()
     End Sub
 
     Private Function ConvertXML(ByVal oldStr As String) As String

@@ -1778,12 +1778,21 @@ Public Class PanelDesignerPage
 
                     Dim panelNode As XmlNode = xmlDoc.DocumentElement
                     If Not panelNode Is Nothing Then
-                        DeletePanelFromDB(panelIDStr, connString)
-                        SavePanelToDB(panelNode, panelIDStr, connString)
-                        Dim groupNode As XmlNode = panelNode.FirstChild
-                        If Not groupNode Is Nothing Then
-                            SaveItemsToDB(groupNode, panelIDStr, "PanelRoot", connString)
-                        End If
+                        ' The old rows are replaced in one transaction, so a failed insert keeps them.
+                        Dim conn As OleDbConnection = New OleDbConnection(connString)
+                        conn.Open()
+                        Try
+                            Dim transaction As OleDbTransaction = conn.BeginTransaction()
+                            DeletePanelFromDB(panelIDStr, transaction)
+                            SavePanelToDB(panelNode, panelIDStr, transaction)
+                            Dim groupNode As XmlNode = panelNode.FirstChild
+                            If Not groupNode Is Nothing Then
+                                SaveItemsToDB(groupNode, panelIDStr, "PanelRoot", transaction)
+                            End If
+                            transaction.Commit()
+                        Finally
+                            conn.Close()
+                        End Try
                     End If
 
                     SaveCssFile()
@@ -1796,41 +1805,39 @@ Public Class PanelDesignerPage
         End If
     End Sub
 
-    Private Sub SaveItemsToDB(ByRef groupNode As XmlNode, ByVal panelIdStr As String, ByVal parentItemIdStr As String, ByVal connString As String)
+    Private Sub SaveItemsToDB(ByRef groupNode As XmlNode, ByVal panelIdStr As String, ByVal parentItemIdStr As String, ByVal transaction As OleDbTransaction)
         Dim itemNode As XmlNode
         Dim groupIdStr As String
         Dim sortOrder As Integer = 1
         For Each itemNode In groupNode.ChildNodes
             If itemNode.HasChildNodes Then
-                groupIdStr = SaveGroupToDB(itemNode.FirstChild, panelIdStr, connString)
-                SaveItemToDB(itemNode, groupIdStr, panelIdStr, parentItemIdStr, sortOrder, connString)
-                SaveItemsToDB(itemNode.FirstChild, panelIdStr, itemNode.Attributes("ID").Value, connString)
+                groupIdStr = SaveGroupToDB(itemNode.FirstChild, panelIdStr, transaction)
+                SaveItemToDB(itemNode, groupIdStr, panelIdStr, parentItemIdStr, sortOrder, transaction)
+                SaveItemsToDB(itemNode.FirstChild, panelIdStr, itemNode.Attributes("ID").Value, transaction)
             Else
-                SaveItemToDB(itemNode, "", panelIdStr, parentItemIdStr, sortOrder, connString)
+                SaveItemToDB(itemNode, "", panelIdStr, parentItemIdStr, sortOrder, transaction)
             End If
             sortOrder += 1
         Next
     End Sub
 
-    Private Sub DeletePanelFromDB(ByVal panelIdStr As String, ByVal connString As String)
-        Dim conn As OleDbConnection = New OleDbConnection(connString)
+    Private Sub DeletePanelFromDB(ByVal panelIdStr As String, ByVal transaction As OleDbTransaction)
+        Dim conn As OleDbConnection = transaction.Connection
 
-        Dim cmd1 As OleDbCommand = New OleDbCommand("DELETE FROM UltimatePanel WHERE (ID = ?)", conn)
+        Dim cmd1 As OleDbCommand = New OleDbCommand("DELETE FROM UltimatePanel WHERE (ID = ?)", conn, transaction)
         cmd1.Parameters.AddWithValue("@ID", panelIdStr)
-        Dim cmd2 As OleDbCommand = New OleDbCommand("DELETE FROM UltimatePanelGroup WHERE (PanelID = ?)", conn)
+        Dim cmd2 As OleDbCommand = New OleDbCommand("DELETE FROM UltimatePanelGroup WHERE (PanelID = ?)", conn, transaction)
         cmd2.Parameters.AddWithValue("@PanelID", panelIdStr)
-        Dim cmd3 As OleDbCommand = New OleDbCommand("DELETE FROM UltimatePanelItem WHERE (PanelID = ?)", conn)
+        Dim cmd3 As OleDbCommand = New OleDbCommand("DELETE FROM UltimatePanelItem WHERE (PanelID = ?)", conn, transaction)
         cmd3.Parameters.AddWithValue("@PanelID", panelIdStr)
 
-        conn.Open()
         cmd1.ExecuteNonQuery()
         cmd2.ExecuteNonQuery()
         cmd3.ExecuteNonQuery()
-        conn.Close()
     End Sub
 
 
-    Private Sub SavePanelToDB(ByRef panelNode As XmlNode, ByVal panelIdStr As String, ByVal connString As String)
+    Private Sub SavePanelToDB(ByRef panelNode As XmlNode, ByVal panelIdStr As String, ByVal transaction As OleDbTransaction)
         Dim attrNode As XmlAttribute
         Dim columns As String = ""
         Dim values As String = ""
@@ -1844,16 +1851,14 @@ Public Class PanelDesignerPage
         values = "?," + Left(values, Len(values) - 1)
         valueList.Insert(0, ConvertXML(panelIdStr))
 
-        Dim conn As OleDbConnection = New OleDbConnection(connString)
-        Dim cmd As OleDbCommand = New OleDbCommand("INSERT INTO UltimatePanel (" & columns & ") values (" & values & ")", conn)
+        Dim conn As OleDbConnection = transaction.Connection
+        Dim cmd As OleDbCommand = New OleDbCommand("INSERT INTO UltimatePanel (" & columns & ") values (" & values & ")", conn, transaction)
         AddParameters(cmd, valueList)
 
-        conn.Open()
         cmd.ExecuteNonQuery()
-        conn.Close()
     End Sub
 
-    Private Function SaveGroupToDB(ByRef groupNode As XmlNode, ByVal panelIdStr As String, ByVal connString As String) As String
+    Private Function SaveGroupToDB(ByRef groupNode As XmlNode, ByVal panelIdStr As String, ByVal transaction As OleDbTransaction) As String
         Dim attrNode As XmlAttribute
         Dim columns As String = ""
         Dim values As String = ""
@@ -1876,18 +1881,16 @@ Public Class PanelDesignerPage
             values = "?," + Left(values, Len(values) - 1)
             valueList.Insert(0, ConvertXML(groupIdStr))
 
-            Dim conn As OleDbConnection = New OleDbConnection(connString)
-            Dim cmd As OleDbCommand = New OleDbCommand("INSERT INTO UltimatePanelGroup (" & columns & ") values (" & values & ")", conn)
+            Dim conn As OleDbConnection = transaction.Connection
+            Dim cmd As OleDbCommand = New OleDbCommand("INSERT INTO UltimatePanelGroup (" & columns & ") values (" & values & ")", conn, transaction)
             AddParameters(cmd, valueList)
 
-            conn.Open()
             cmd.ExecuteNonQuery()
-            conn.Close()
         End If
         Return groupIdStr
     End Function
 
-    Private Sub SaveItemToDB(ByRef itemNode As XmlNode, ByVal groupIdStr As String, ByVal panelIdStr As String, ByVal parentItemIdStr As String, ByVal sortOrderStr As String, ByVal connString As String)
+    Private Sub SaveItemToDB(ByRef itemNode As XmlNode, ByVal groupIdStr As String, ByVal panelIdStr As String, ByVal parentItemIdStr As String, ByVal sortOrderStr As String, ByVal transaction As OleDbTransaction)
         Dim attrNode As XmlAttribute
         Dim columns As String = ""
         Dim values As String = ""
@@ -1914,13 +1917,11 @@ Public Class PanelDesignerPage
         values = "?," + Left(values, Len(values) - 1)
         valueList.Insert(0, ConvertXML(parentItemIdStr))
 
-        Dim conn As OleDbConnection = New OleDbConnection(connString)
-        Dim cmd As OleDbCommand = New OleDbCommand("INSERT INTO UltimatePanelItem (" & columns & ") values (" & values & ")", conn)
+        Dim conn As OleDbConnection = transaction.Connection
+        Dim cmd As OleDbCommand = New OleDbCommand("INSERT INTO UltimatePanelItem (" & columns & ") values (" & values & ")", conn, transaction)
         AddParameters(cmd, valueList)
 
-        conn.Open()
         cmd.ExecuteNonQuery()
-        conn.Close()
     End Sub
 
     Private Sub AddParameters(ByVal cmd As OleDbCommand, ByVal valueList As List(Of String))
