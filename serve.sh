@@ -17,6 +17,8 @@ http {
   server {
     listen 127.0.0.1:$port;
     root $app;
+    # The designers' files in App_Data are not served, as IIS keeps that folder hidden.
+    location ~* ^/App_Data/ { return 404; }
     location / {
       fastcgi_pass 127.0.0.1:$fcgi;
       include /etc/nginx/fastcgi_params;

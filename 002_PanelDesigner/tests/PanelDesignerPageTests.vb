@@ -196,6 +196,8 @@ Public Class PanelDesignerPageTests
         Assert.Equal("", page.Status)
         Assert.Contains("Item3", IO.File.ReadAllText(Path.Combine(panelFolder, "Panel.xml")))
         Assert.True(IO.File.Exists(Path.Combine(panelFolder, "UltimatePanel.css")))
+        Dim savedUrl As String = host.Url.Replace("PanelDesignerPage.aspx", "App_Data/" & Path.GetFileName(panelFolder) & "/Panel.xml")
+        Assert.Throws(Of System.Net.WebException)(Function() New System.Net.WebClient().DownloadString(savedUrl))
         page.Click("ibNewPanel")
         Assert.DoesNotContain("Item1", page.Xml)
         page.Click("ibOpenPanel")
