@@ -1566,7 +1566,8 @@ Public Class MenuDesignerPage
 
     Private Function InMenuFolder(ByVal file As String) As Boolean
         'Menu files and the CSS files beside them are read and written only inside the folder of the MenuFolder setting
-        Dim folder As String = IO.Path.GetFullPath(MapPath(System.Web.Configuration.WebConfigurationManager.AppSettings("MenuFolder"))).TrimEnd(IO.Path.DirectorySeparatorChar) + IO.Path.DirectorySeparatorChar
+        Dim folder As String = MapPath(System.Web.Configuration.WebConfigurationManager.AppSettings("MenuFolder"))
+        folder = IO.Path.GetFullPath(folder).TrimEnd(IO.Path.DirectorySeparatorChar) + IO.Path.DirectorySeparatorChar
         Return IO.Path.GetFullPath(file.Replace("\"c, IO.Path.DirectorySeparatorChar)).StartsWith(folder, StringComparison.OrdinalIgnoreCase)
     End Function
 

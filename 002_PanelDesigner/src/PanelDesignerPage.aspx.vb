@@ -1992,7 +1992,8 @@ Public Class PanelDesignerPage
 
     Private Function InPanelFolder(ByVal file As String) As Boolean
         ' Panel files and the CSS files beside them are read and written only inside the folder of the PanelFolder setting
-        Dim folder As String = Path.GetFullPath(MapPath(WebConfigurationManager.AppSettings("PanelFolder"))).TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar
+        Dim folder As String = MapPath(WebConfigurationManager.AppSettings("PanelFolder"))
+        folder = Path.GetFullPath(folder).TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar
         Return Path.GetFullPath(file.Replace("\"c, Path.DirectorySeparatorChar)).StartsWith(folder, StringComparison.OrdinalIgnoreCase)
     End Function
 #End Region
