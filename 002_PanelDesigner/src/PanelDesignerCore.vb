@@ -367,7 +367,7 @@ Public Class PanelDesignerCore
 
         ' if panel root level, then add more group
         If parentID = PANEL_ROOT_ITEM_ID Then
-            itemNode = AddNewGroup(itemNode)
+            AddNewGroup(itemNode)
         End If
 
     End Sub
@@ -433,14 +433,13 @@ Public Class PanelDesignerCore
         ' If the item's group hangs directly under Panel, the item is already at the top level.
         If itemNode.ParentNode.ParentNode Is xmlPanel.DocumentElement Then Return False
 
-        Dim parentNode As Xml.XmlNode = itemNode.ParentNode
-        Dim grandParentNode As Xml.XmlNode = itemNode.ParentNode.ParentNode.ParentNode
-        Dim parentOfParentNode As Xml.XmlNode = itemNode.ParentNode.ParentNode
-        grandParentNode.InsertAfter(itemNode, parentOfParentNode)
+        Dim outerGroupNode As Xml.XmlNode = itemNode.ParentNode.ParentNode.ParentNode
+        Dim parentItemNode As Xml.XmlNode = itemNode.ParentNode.ParentNode
+        outerGroupNode.InsertAfter(itemNode, parentItemNode)
 
         ' The moved item gets a new empty Group appended if it has none, so it can take children
         ' and can later move right again.
-        If Not itemNode.HasChildNodes Then itemNode = AddNewGroup(itemNode)
+        If Not itemNode.HasChildNodes Then AddNewGroup(itemNode)
 
         Return True
     End Function
