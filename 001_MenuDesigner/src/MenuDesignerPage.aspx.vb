@@ -117,7 +117,7 @@ Public Class MenuDesignerPage
                 Dim i As String = tv.SelectedNodeIndex
                 LoadMenuIntoTreeView()
                 tv.SelectedNodeIndex = i
-                selectedItemID = CType(tv.GetNodeFromIndex(i), BaseChildNode).ID
+                selectedItemID = tv.GetNodeFromIndex(i).ID
                 lblStatus.Text = ""
             End If
         Catch ex As Exception
@@ -993,8 +993,8 @@ Public Class MenuDesignerPage
             lblStatus.Text = "Menu root can't be removed."
         Else
             Dim itemID As String = selectedItemID
-            Dim parentItem As Microsoft.Web.UI.WebControls.TreeNode = CType(tv.GetNodeFromIndex(tv.SelectedNodeIndex), BaseChildNode).Parent
-            selectedItemID = CType(parentItem, BaseChildNode).ID
+            Dim parentItem As Microsoft.Web.UI.WebControls.TreeNode = tv.GetNodeFromIndex(tv.SelectedNodeIndex).Parent
+            selectedItemID = parentItem.ID
             menu.RemoveItem(itemID)
             RefreshPage()
         End If

@@ -146,7 +146,7 @@ Public Class PanelDesignerPage
                 LoadPanelIntoTreeView()
 
                 tv.SelectedNodeIndex = selectedIndex
-                selectedItemID = (CType(tv.GetNodeFromIndex(selectedIndex), BaseChildNode)).ID
+                selectedItemID = tv.GetNodeFromIndex(selectedIndex).ID
 
                 lblStatus.Text = ""
             End If
@@ -244,7 +244,7 @@ Public Class PanelDesignerPage
         Else
             Dim tnParent As Microsoft.Web.UI.WebControls.TreeNode = CType(tv.GetNodeFromIndex(tv.SelectedNodeIndex).Parent, Microsoft.Web.UI.WebControls.TreeNode)
 
-            If CType(tnParent, BaseChildNode).ID = PANEL_ROOT_ITEM_ID Then
+            If tnParent.ID = PANEL_ROOT_ITEM_ID Then
                 LoadGroupProperties(selectedItemID)
                 LoadItemProperties(selectedItemID)
 
@@ -552,7 +552,7 @@ Public Class PanelDesignerPage
     Private Sub ClearTreeView()
         tv.Nodes(0).Remove()
         Dim tn As New Microsoft.Web.UI.WebControls.TreeNode
-        CType(tn, BaseChildNode).ID = PANEL_ROOT_ITEM_ID
+        tn.ID = PANEL_ROOT_ITEM_ID
         tn.Text = "Panel"
         tv.Nodes.Add(tn)
     End Sub
@@ -586,11 +586,11 @@ Public Class PanelDesignerPage
             End If
 
             childItem = New Microsoft.Web.UI.WebControls.TreeNode
-            CType(childItem, BaseChildNode).ID = itemID
+            childItem.ID = itemID
             childItem.Text = itemName
             parent.Nodes.Add(childItem)
 
-            If CType(childItem, BaseChildNode).ID = selectedItemID Then
+            If childItem.ID = selectedItemID Then
                 tv.SelectedNodeIndex = childItem.GetNodeIndex
             End If
 
@@ -1347,7 +1347,7 @@ Public Class PanelDesignerPage
             itemID = selectedItemID
 
             Dim tnParent As Microsoft.Web.UI.WebControls.TreeNode = CType(tv.GetNodeFromIndex(tv.SelectedNodeIndex).Parent, Microsoft.Web.UI.WebControls.TreeNode)
-            selectedItemID = CType(tnParent, BaseChildNode).ID
+            selectedItemID = tnParent.ID
 
             panel.RemoveItem(itemID)
 

@@ -6,17 +6,12 @@ Imports System.Web.UI
 
 Namespace Microsoft.Web.UI.WebControls
 
-    Public Class BaseChildNode
+    Public Class TreeNode
+        Private ReadOnly childNodes As New TreeNodeCollection(Me)
+
         Public Property ID As String
         ' The parent TreeNode, or the TreeView for a root node.
         Public Property Parent As Object
-    End Class
-
-    Public Class TreeNode
-        Inherits BaseChildNode
-
-        Private ReadOnly childNodes As New TreeNodeCollection(Me)
-
         Public Property Text As String
 
         Public ReadOnly Property Nodes As TreeNodeCollection
