@@ -1702,7 +1702,7 @@ Public Class PanelDesignerPage
                 Dim cssFile As String = Request("cssFile")
                 If cssFile <> "null" Then
                     panel.SetPanelProperty("CssFile", cssFile)
-                    CType(mp.FindControl("txtpanel_CssFile"), TextBox).Text = cssFile
+                    CType(mp.FindControl("txtPanel_CssFile"), TextBox).Text = cssFile
                     RefreshPage()
                     lblPanelModified.Visible = False
                 End If
@@ -1723,17 +1723,17 @@ Public Class PanelDesignerPage
             Else
                 Try
                     ' Open Connection
-                    Dim da1 As New OleDbDataAdapter("SELECT * FROM UltimatePanel WHERE (ID = ?)", connString)
-                    da1.SelectCommand.Parameters.AddWithValue("@ID", panelIDStr)
-                    Dim da2 As New OleDbDataAdapter("SELECT * FROM UltimatePanelGroup WHERE (PanelID = ?)", connString)
-                    da2.SelectCommand.Parameters.AddWithValue("@PanelID", panelIDStr)
-                    Dim da3 As New OleDbDataAdapter("SELECT * FROM UltimatePanelItem WHERE (PanelID = ?) ORDER BY ParentItemID, SortOrder", connString)
-                    da3.SelectCommand.Parameters.AddWithValue("@PanelID", panelIDStr)
+                    Dim daPanel As New OleDbDataAdapter("SELECT * FROM UltimatePanel WHERE (ID = ?)", connString)
+                    daPanel.SelectCommand.Parameters.AddWithValue("@ID", panelIDStr)
+                    Dim daGroup As New OleDbDataAdapter("SELECT * FROM UltimatePanelGroup WHERE (PanelID = ?)", connString)
+                    daGroup.SelectCommand.Parameters.AddWithValue("@PanelID", panelIDStr)
+                    Dim daItem As New OleDbDataAdapter("SELECT * FROM UltimatePanelItem WHERE (PanelID = ?) ORDER BY ParentItemID, SortOrder", connString)
+                    daItem.SelectCommand.Parameters.AddWithValue("@PanelID", panelIDStr)
                     Dim ds As New DataSet("UltimatePanel")
 
-                    da1.Fill(ds, "UltimatePanel")
-                    da2.Fill(ds, "UltimatePanelGroup")
-                    da3.Fill(ds, "UltimatePanelItem")
+                    daPanel.Fill(ds, "UltimatePanel")
+                    daGroup.Fill(ds, "UltimatePanelGroup")
+                    daItem.Fill(ds, "UltimatePanelItem")
 
                     up.DataSource = ds
                     up.DataBind()
@@ -1824,16 +1824,16 @@ Public Class PanelDesignerPage
     Private Sub DeletePanelFromDB(ByVal panelIdStr As String, ByVal transaction As OleDbTransaction)
         Dim conn As OleDbConnection = transaction.Connection
 
-        Dim cmd1 As OleDbCommand = New OleDbCommand("DELETE FROM UltimatePanel WHERE (ID = ?)", conn, transaction)
-        cmd1.Parameters.AddWithValue("@ID", panelIdStr)
-        Dim cmd2 As OleDbCommand = New OleDbCommand("DELETE FROM UltimatePanelGroup WHERE (PanelID = ?)", conn, transaction)
-        cmd2.Parameters.AddWithValue("@PanelID", panelIdStr)
-        Dim cmd3 As OleDbCommand = New OleDbCommand("DELETE FROM UltimatePanelItem WHERE (PanelID = ?)", conn, transaction)
-        cmd3.Parameters.AddWithValue("@PanelID", panelIdStr)
+        Dim cmdPanel As OleDbCommand = New OleDbCommand("DELETE FROM UltimatePanel WHERE (ID = ?)", conn, transaction)
+        cmdPanel.Parameters.AddWithValue("@ID", panelIdStr)
+        Dim cmdGroup As OleDbCommand = New OleDbCommand("DELETE FROM UltimatePanelGroup WHERE (PanelID = ?)", conn, transaction)
+        cmdGroup.Parameters.AddWithValue("@PanelID", panelIdStr)
+        Dim cmdItem As OleDbCommand = New OleDbCommand("DELETE FROM UltimatePanelItem WHERE (PanelID = ?)", conn, transaction)
+        cmdItem.Parameters.AddWithValue("@PanelID", panelIdStr)
 
-        cmd1.ExecuteNonQuery()
-        cmd2.ExecuteNonQuery()
-        cmd3.ExecuteNonQuery()
+        cmdPanel.ExecuteNonQuery()
+        cmdGroup.ExecuteNonQuery()
+        cmdItem.ExecuteNonQuery()
     End Sub
 
 
