@@ -1412,25 +1412,25 @@ Public Class MenuDesignerPage
     End Sub
 
     Private Sub SaveMenuToDB(ByRef menuNode As XmlNode, ByVal menuIdStr As String, ByVal dbTransaction As System.Data.OleDb.OleDbTransaction)
-        Dim MenuIdFldName As String = ""
+        Dim FieldNames As String = ""
         Dim SaveDataSource As String = ""
         Dim SaveValues As New List(Of String)
         Dim attr As XmlAttribute
 
         For Each attr In menuNode.Attributes
-            MenuIdFldName = MenuIdFldName + "[" + attr.Name + "],"
+            FieldNames = FieldNames + "[" + attr.Name + "],"
             SaveDataSource = SaveDataSource + "?,"
             SaveValues.Add(attr.Value)
         Next
 
-        MenuIdFldName = ("[ID]," + MenuIdFldName).TrimEnd(","c)
+        FieldNames = ("[ID]," + FieldNames).TrimEnd(","c)
         SaveDataSource = ("?," + SaveDataSource).TrimEnd(","c)
         SaveValues.Insert(0, menuIdStr)
 
         Dim dbCon As System.Data.OleDb.OleDbConnection = dbTransaction.Connection
 
         ' Insert new menu
-        Dim dbCmd As New System.Data.OleDb.OleDbCommand("INSERT INTO UltimateMenu (" + MenuIdFldName + ") values (" + SaveDataSource + ")", dbCon, dbTransaction)
+        Dim dbCmd As New System.Data.OleDb.OleDbCommand("INSERT INTO UltimateMenu (" + FieldNames + ") values (" + SaveDataSource + ")", dbCon, dbTransaction)
         For Each saveValue As String In SaveValues
             ' Convert <, >, & and " into XML correct format.
             dbCmd.Parameters.AddWithValue("?", ConvertXML(saveValue))
@@ -1441,30 +1441,30 @@ Public Class MenuDesignerPage
 
     Private Function SaveGroupToDB(ByRef groupNode As XmlNode, ByVal menuIdStr As String, ByVal dbTransaction As System.Data.OleDb.OleDbTransaction) As String
         ' Insert new groups
-        Dim GroupIdFldName As String = ""
+        Dim FieldNames As String = ""
         Dim SaveDataSource As String = ""
         Dim SaveValues As New List(Of String)
         Dim attr As XmlAttribute
         Dim LocalGroupId As String = ""
 
         For Each attr In groupNode.Attributes
-            GroupIdFldName = GroupIdFldName + "[" + attr.Name + "],"
+            FieldNames = FieldNames + "[" + attr.Name + "],"
             SaveDataSource = SaveDataSource + "?,"
             SaveValues.Add(attr.Value)
         Next
 
-        If Not (GroupIdFldName = "") Then
+        If Not (FieldNames = "") Then
             groupCount += 1
             LocalGroupId = "Group" + CStr(groupCount)
-            GroupIdFldName = "[MenuID]," + GroupIdFldName
+            FieldNames = "[MenuID]," + FieldNames
             SaveDataSource = "?," + SaveDataSource
             SaveValues.Insert(0, menuIdStr)
-            GroupIdFldName = "[ID]," + Left(GroupIdFldName, Len(GroupIdFldName) - 1)
+            FieldNames = "[ID]," + Left(FieldNames, Len(FieldNames) - 1)
             SaveDataSource = "?," + Left(SaveDataSource, Len(SaveDataSource) - 1)
             SaveValues.Insert(0, LocalGroupId)
 
             Dim dbCon As System.Data.OleDb.OleDbConnection = dbTransaction.Connection
-            Dim dbCmd As New System.Data.OleDb.OleDbCommand("INSERT INTO UltimateMenuGroup (" + GroupIdFldName + ") values (" + SaveDataSource + ")", dbCon, dbTransaction)
+            Dim dbCmd As New System.Data.OleDb.OleDbCommand("INSERT INTO UltimateMenuGroup (" + FieldNames + ") values (" + SaveDataSource + ")", dbCon, dbTransaction)
             For Each saveValue As String In SaveValues
                 ' Convert <, >, & and " into XML correct format.
                 dbCmd.Parameters.AddWithValue("?", ConvertXML(saveValue))
@@ -1477,34 +1477,34 @@ Public Class MenuDesignerPage
 
     Private Sub SaveItemToDB(ByRef itemNode As XmlNode, ByVal groupIdStr As String, ByVal menuIdStr As String, ByVal parentItemIdStr As String, ByVal sortOrderStr As String, ByVal dbTransaction As System.Data.OleDb.OleDbTransaction)
         ' Insert new item
-        Dim ItemInfFldName As String = ""
+        Dim FieldNames As String = ""
         Dim SaveDataSource As String = ""
         Dim SaveValues As New List(Of String)
         Dim attr As XmlAttribute
 
         For Each attr In itemNode.Attributes
-            ItemInfFldName = ItemInfFldName + "[" + attr.Name + "],"
+            FieldNames = FieldNames + "[" + attr.Name + "],"
             SaveDataSource = SaveDataSource + "?,"
             SaveValues.Add(attr.Value)
         Next
 
         If Not (groupIdStr = "") Then
-            ItemInfFldName = "[GroupID]," + ItemInfFldName
+            FieldNames = "[GroupID]," + FieldNames
             SaveDataSource = "?," + SaveDataSource
             SaveValues.Insert(0, groupIdStr)
         End If
-        ItemInfFldName = "[MenuID]," + ItemInfFldName
+        FieldNames = "[MenuID]," + FieldNames
         SaveDataSource = "?," + SaveDataSource
         SaveValues.Insert(0, menuIdStr)
-        ItemInfFldName = "[SortOrder]," + ItemInfFldName
+        FieldNames = "[SortOrder]," + FieldNames
         SaveDataSource = "?," + SaveDataSource
         SaveValues.Insert(0, sortOrderStr)
-        ItemInfFldName = "[ParentItemID]," + Left(ItemInfFldName, Len(ItemInfFldName) - 1)
+        FieldNames = "[ParentItemID]," + Left(FieldNames, Len(FieldNames) - 1)
         SaveDataSource = "?," + Left(SaveDataSource, Len(SaveDataSource) - 1)
         SaveValues.Insert(0, parentItemIdStr)
 
         Dim dbCon As System.Data.OleDb.OleDbConnection = dbTransaction.Connection
-        Dim dbCmd As New System.Data.OleDb.OleDbCommand("INSERT INTO UltimateMenuItem (" + ItemInfFldName + ") values (" + SaveDataSource + ")", dbCon, dbTransaction)
+        Dim dbCmd As New System.Data.OleDb.OleDbCommand("INSERT INTO UltimateMenuItem (" + FieldNames + ") values (" + SaveDataSource + ")", dbCon, dbTransaction)
         For Each saveValue As String In SaveValues
             ' Convert <, >, & and " into XML correct format.
             dbCmd.Parameters.AddWithValue("?", ConvertXML(saveValue))
