@@ -682,16 +682,16 @@ namespace WinFormsCS
 			
 			// do the replacemnet in two steps: the first replacement affects the words before the current word
 			// and the second replacement effects the remaining words...
-			string textToSpellCheck = this.textToSpellCheck.ToString();
-			string str1 = (index > 0 ? textToSpellCheck.Substring(0, index) : "");
-			string str2 = textToSpellCheck.Substring(index, textToSpellCheck.Length - index);
+			string text = this.textToSpellCheck.ToString();
+			string textBefore = (index > 0 ? text.Substring(0, index) : "");
+			string textRemaining = text.Substring(index, text.Length - index);
 			InsertIntoArray(arrChangeAll, oldWord);
-			string newStr1 = ReplaceAllWholeWords(str1, oldWord, newWord);
-			string newStr2 = ReplaceAllWholeWords(str2, oldWord, newWord);
-			this.textToSpellCheck = new StringBuilder(newStr1 + newStr2);
+			string newTextBefore = ReplaceAllWholeWords(textBefore, oldWord, newWord);
+			string newTextRemaining = ReplaceAllWholeWords(textRemaining, oldWord, newWord);
+			this.textToSpellCheck = new StringBuilder(newTextBefore + newTextRemaining);
 
 			// subtract the number of old words and correcting the index for the addition of the new word...
-			wordIdx += GetWordCount(newStr1) - GetWordCount(str1) + (GetWordCount(newWord) - 1);
+			wordIdx += GetWordCount(newTextBefore) - GetWordCount(textBefore) + (GetWordCount(newWord) - 1);
 
 			txtSpellError.Text = this.textToSpellCheck.ToString();
 			PopulateWordColl();
